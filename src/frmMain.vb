@@ -741,12 +741,44 @@ Public Class frmMain
 
     End Sub
 
+    Private Sub DrawHangmanConnection(ByVal intensity As Integer)
+
+        ' Brace, closing the gaps in the left and top lines
+        ledMain.DrawVerticalLine(18, 32, 35, intensity)
+        ledMain.DrawHorizontalLine(37, 39, 13, intensity)
+        For intStep As Integer = 1 To 21
+            If intStep < 19 Then ledMain(18 + intStep, 32 - intStep) = intensity
+            ledMain(18 + intStep, 35 - intStep) = intensity
+        Next
+
+    End Sub
+
     Private Sub DrawHangmanRight(ByVal intensity As Integer)
 
         ' Right line
         ledMain.DrawVerticalLine(60, 13, 20, intensity)
         ledMain.DrawVerticalLine(57, 13, 20, intensity)
         ledMain.DrawHorizontalLine(57, 60, 20, intensity)
+
+    End Sub
+
+    Private Sub DrawHangmanNoose(ByVal intensity As Integer)
+
+        ' Noose
+        ledMain.DrawVerticalLine(58, 21, 25, intensity)
+        ledMain.DrawVerticalLine(59, 21, 25, intensity)
+
+    End Sub
+
+    Private Sub DrawHangmanFace(ByVal intensity As Integer)
+
+        ' Head
+        ledMain.DrawRectangle(53, 26, 11, 11, intensity)
+
+        ' Eyes and mouth
+        ledMain.DrawRectangle(55, 29, 1, 1, intensity)
+        ledMain.DrawRectangle(61, 29, 1, 1, intensity)
+        ledMain.DrawHorizontalLine(56, 61, 34, intensity)
 
     End Sub
 
@@ -766,6 +798,50 @@ Public Class frmMain
         ledMain.DrawRectangle(55, 43, 1, 1, intensity)
         ledMain.DrawRectangle(61, 43, 1, 1, intensity)
         ledMain.DrawRectangle(58, 50, 1, 1, intensity)
+
+    End Sub
+
+    Private Sub DrawHangmanLeftArm(ByVal intensity As Integer)
+
+        ' Left arm
+        For intStep As Integer = 0 To 10
+            ledMain(52 - intStep, 41 + intStep) = intensity
+            If intStep < 9 Then ledMain(52 - intStep, 43 + intStep) = intensity
+        Next
+        ledMain.DrawHorizontalLine(42, 44, 51, intensity)
+
+    End Sub
+
+    Private Sub DrawHangmanRightArm(ByVal intensity As Integer)
+
+        ' Right arm
+        For intStep As Integer = 0 To 10
+            ledMain(65 + intStep, 41 + intStep) = intensity
+            If intStep < 9 Then ledMain(65 + intStep, 43 + intStep) = intensity
+        Next
+        ledMain.DrawHorizontalLine(73, 75, 51, intensity)
+
+    End Sub
+
+    Private Sub DrawHangmanLeftLeg(ByVal intensity As Integer)
+
+        ' Left leg
+        For intStep As Integer = 0 To 33
+            ledMain(52 - intStep \ 3, 56 + intStep) = intensity
+            ledMain(56 - intStep \ 3, 56 + intStep) = intensity
+        Next
+        ledMain.DrawHorizontalLine(41, 45, 89, intensity)
+
+    End Sub
+
+    Private Sub DrawHangmanRightLeg(ByVal intensity As Integer)
+
+        ' Right leg
+        For intStep As Integer = 0 To 33
+            ledMain(65 + intStep \ 3, 56 + intStep) = intensity
+            ledMain(61 + intStep \ 3, 56 + intStep) = intensity
+        Next
+        ledMain.DrawHorizontalLine(72, 76, 89, intensity)
 
     End Sub
 
