@@ -331,6 +331,7 @@ Public Class frmMain
             If MessageBox.Show("All different words have been used. Do you want to use the words in memory again?", "Hangman", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                 alWords.AddRange(alUsed)
                 alUsed.Clear()
+                Return GetNextWord()
             Else
                 Return False
             End If
@@ -1129,8 +1130,9 @@ Public Class frmMain
 
     ''' <summary>
     ''' Words.txt and Used.txt must both exist, otherwise both lists stay empty. Lines are split
-    ''' by dropping LF and splitting on CR. Example: APPLE CRLF BANANA CRLF gives APPLE, BANANA
-    ''' and a trailing empty entry, which is then removed.
+    ''' by dropping CR and splitting on LF, so CRLF and LF files both give one entry a line.
+    ''' Example: APPLE CRLF BANANA CRLF gives APPLE, BANANA and a trailing empty entry, which is
+    ''' then removed.
     ''' </summary>
     Private Sub LoadWords()
 
@@ -1149,7 +1151,7 @@ Public Class frmMain
         Try
             ' Open Words.txt and add the words to alWords
             oReader = New StreamReader(Application.StartupPath + "\Words.txt")
-            alWords.AddRange(oReader.ReadToEnd.Replace(Chr(10), "").Split(Chr(13)))
+            alWords.AddRange(oReader.ReadToEnd.Replace(Chr(13), "").Split(Chr(10)))
 
             ' Make sure there are no empty strings
             While alWords.Contains("")
@@ -1167,7 +1169,7 @@ Public Class frmMain
         Try
             ' Open Used.txt and add the words to alUsed
             oReader = New StreamReader(Application.StartupPath + "\Used.txt")
-            alUsed.AddRange(oReader.ReadToEnd.Replace(Chr(10), "").Split(Chr(13)))
+            alUsed.AddRange(oReader.ReadToEnd.Replace(Chr(13), "").Split(Chr(10)))
 
             ' Make sure there are no empty strings
             While alUsed.Contains("")
