@@ -44,8 +44,8 @@ Public Class frmMain
     ''' </summary>
     Private bPlaySounds As Boolean = True
     ''' <summary>
-    ''' Counts down the remaining time. It is rebuilt from intRemainingSeconds on load and after
-    ''' each finished game, not in NewGame.
+    ''' Counts down the remaining time. It is rebuilt from intRemainingSeconds on load, in NewGame
+    ''' and after each finished game.
     ''' </summary>
     Private tsElapsed As TimeSpan
     Private intRemainingSeconds As Integer = 60
@@ -164,6 +164,7 @@ Public Class frmMain
 
         ' Refresh Options
         LoadOptions()
+        tsElapsed = New TimeSpan(0, 0, intRemainingSeconds)
 
         ' Get next word
         If GetNextWord() = False Then Exit Sub
