@@ -86,7 +86,8 @@ Public Class GameTests
             For wrong As Integer = 1 To 11
                 g.Type("BCDFGIJKMOQ".Chars(wrong - 1))
                 ' Parts reached are bright, the one just added is highlighted, the rest dim.
-                Assert.Equal(Enumerable.Range(0, 12).Select(Function(part) If(part < wrong, 3, If(part = wrong, 2, 1))), Figure(g))
+                Dim added As Integer = wrong
+                Assert.Equal(Enumerable.Range(0, 12).Select(Function(part) If(part < added, 3, If(part = added, 2, 1))), Figure(g))
             Next
             Assert.True(g.Field("bGameInProgress"))
 
