@@ -1234,15 +1234,15 @@ Public Class frmMain
 
     ''' <summary>
     ''' MouseDown shows the pressed image and MouseUp restores it and acts. Both ignore clicks
-    ''' while a game runs.
+    ''' while a game runs, and Start ignores them while the options are shown.
     ''' </summary>
     Private Sub picStart_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picStart.MouseDown
-        If bGameInProgress = True Then Exit Sub
+        If bGameInProgress = True OrElse bShowingOptions = True Then Exit Sub
         picStart.Image = GetImage("Startc")
     End Sub
 
     Private Sub picStart_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picStart.MouseUp
-        If bGameInProgress = True Then Exit Sub
+        If bGameInProgress = True OrElse bShowingOptions = True Then Exit Sub
         If bPlaySounds = True Then PlaySound("Click")
         picStart.Image = GetImage("Start")
         NewGame()

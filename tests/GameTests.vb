@@ -134,6 +134,10 @@ Public Class GameTests
             Assert.Equal(5, g.Field("intRemainingSeconds"))
             Assert.True(g.Shows(125, 25, "20"))
             Assert.True(g.Shows(130, 45, "5"))
+
+            ' Start does nothing while the options are shown.
+            g.Click("picStart")
+            Assert.False(g.Field("bGameInProgress"))
         End Using
     End Sub
 
