@@ -79,12 +79,12 @@ Partial Public Class LEDDisplay
             For intXX = x1 To x2
                 intDots(intXX, y) = intensity
             Next
-            Invalidate(New Rectangle(x1 * 3, y * 3, (x2 - x1) * 3, 2))
+            Invalidate(New Rectangle(x1 * 3, y * 3, ((x2 - x1) * 3) + 2, 2))
         Else
             For intXX = x2 To x1
                 intDots(intXX, y) = intensity
             Next
-            Invalidate(New Rectangle(x2 * 3, y * 3, (x1 - x2) * 3, 2))
+            Invalidate(New Rectangle(x2 * 3, y * 3, ((x1 - x2) * 3) + 2, 2))
         End If
     End Sub
 

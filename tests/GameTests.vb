@@ -23,6 +23,14 @@ Public Class GameTests
             Assert.True(g.Shows(30, 60, "PRESS START BUTTON TO BEGIN"))
             Assert.Equal({"0", "0", "0", "0"}, Game.Lines("Stats.txt"))
             Assert.Equal({"-1", "7", "60"}, Game.Lines("Options.txt"))
+
+            ' A horizontal line repaints its last dot too, whichever end is given first.
+            Dim repainted As New List(Of Rectangle)
+            AddHandler g.Form.ledMain.Invalidated, Sub(sender, e) repainted.Add(e.InvalidRect)
+            g.Form.ledMain.DrawHorizontalLine(40, 40, 20)
+            g.Form.ledMain.DrawHorizontalLine(50, 45, 20)
+            Assert.True(repainted.Exists(Function(r) r.Contains(120, 60)))
+            Assert.True(repainted.Exists(Function(r) r.Contains(150, 60)))
         End Using
     End Sub
 
