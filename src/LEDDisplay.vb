@@ -28,7 +28,11 @@ Partial Public Class LEDDisplay
                 For intColumn As Integer = 0 To 126
                     ' Dots sit on a 3-pixel pitch as 2x2 ellipses; a dot is repainted only when
                     ' its top-left pixel lies inside the clip rectangle.
-                    If e.ClipRectangle.Contains(intRow * 3, intColumn * 3) Then .FillEllipse(New SolidBrush(cDotColors(intDots(intRow, intColumn))), intRow * 3, intColumn * 3, 2, 2)
+                    If e.ClipRectangle.Contains(intRow * 3, intColumn * 3) Then
+                        Using brDot As New SolidBrush(cDotColors(intDots(intRow, intColumn)))
+                            .FillEllipse(brDot, intRow * 3, intColumn * 3, 2, 2)
+                        End Using
+                    End If
                 Next
             Next
         End With
