@@ -81,6 +81,8 @@ Public Class frmMain
     ''' argument as an in-memory WAV image.
     ''' </summary>
     Private Const SND_MEMORY As Int32 = 4
+    ' Pins the WAV image that an asynchronous PlaySound is still reading
+    Private hSound As System.Runtime.InteropServices.GCHandle
 
 #End Region
 
@@ -908,7 +910,12 @@ Public Class frmMain
         Dim data(CInt(ums.Length)) As Byte
         ums.Read(data, 0, CInt(ums.Length))
 
+        ' SND_ASYNC reads the image after the call returns, so it stays pinned until the next
+        ' sound, which stops this one, has started.
+        Dim hPlaying As System.Runtime.InteropServices.GCHandle = hSound
+        hSound = System.Runtime.InteropServices.GCHandle.Alloc(data, System.Runtime.InteropServices.GCHandleType.Pinned)
         PlaySound(data, IntPtr.Zero, SND_ASYNC Or SND_MEMORY)
+        If hPlaying.IsAllocated Then hPlaying.Free()
     End Sub
 
 #End Region
