@@ -44,11 +44,11 @@ Public Class frmMain
     ''' </summary>
     Private bPlaySounds As Boolean = True
     ''' <summary>
-    ''' Counts down the remaining time. It is rebuilt from intRemainingSeconds on load, in NewGame
+    ''' Counts down the remaining time. It is rebuilt from intSecondsPerWord on load, in NewGame
     ''' and after each finished game.
     ''' </summary>
-    Private tsElapsed As TimeSpan
-    Private intRemainingSeconds As Integer = 60
+    Private tsRemaining As TimeSpan
+    Private intSecondsPerWord As Integer = 60
 
     ' Holds arraylists for words
     Private alWords As New ArrayList
@@ -118,8 +118,8 @@ Public Class frmMain
 #Region " Form Load "
 
     ''' <summary>
-    ''' LoadOptions must run before the timer block, because tsElapsed is built from
-    ''' intRemainingSeconds. LoadStats and LoadOptions create their files on first run.
+    ''' LoadOptions must run before the timer block, because tsRemaining is built from
+    ''' intSecondsPerWord. LoadStats and LoadOptions create their files on first run.
     ''' </summary>
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -136,7 +136,7 @@ Public Class frmMain
         LoadWords()
 
         ' Init timer
-        tsElapsed = New TimeSpan(0, 0, intRemainingSeconds)
+        tsRemaining = New TimeSpan(0, 0, intSecondsPerWord)
         ' The timer is only created here; NewGame starts it.
         tTimer = New Timer
         tTimer.Interval = 1000
@@ -166,7 +166,7 @@ Public Class frmMain
 
         ' Refresh Options
         LoadOptions()
-        tsElapsed = New TimeSpan(0, 0, intRemainingSeconds)
+        tsRemaining = New TimeSpan(0, 0, intSecondsPerWord)
 
         ' Get next word
         If GetNextWord() = False Then Exit Sub
@@ -288,7 +288,7 @@ Public Class frmMain
             ' Set flags
             LoadOptions()
             ' Options are re-read so the next countdown starts from the saved time per word.
-            tsElapsed = New TimeSpan(0, 0, intRemainingSeconds)
+            tsRemaining = New TimeSpan(0, 0, intSecondsPerWord)
             ' Assigning the WithEvents field moves the Tick handler to the new instance.
             tTimer = New Timer
             tTimer.Interval = 1000
@@ -312,7 +312,7 @@ Public Class frmMain
 
             ' Set flags
             LoadOptions()
-            tsElapsed = New TimeSpan(0, 0, intRemainingSeconds)
+            tsRemaining = New TimeSpan(0, 0, intSecondsPerWord)
             tTimer.Interval = 1000
             bGameInProgress = False
             ChangeButtonStates(True)
@@ -505,14 +505,14 @@ Public Class frmMain
     ''' </summary>
     Private Sub tTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tTimer.Tick
 
-        If tsElapsed.TotalSeconds = 0 Then
+        If tsRemaining.TotalSeconds = 0 Then
             ' Setting the remaining guesses to 0 sends a timeout through the same loss path as
             ' running out of guesses.
             tTimer.Stop()
             intRemainingGuesses = 0
             CheckForGameEnd()
         Else
-            tsElapsed = tsElapsed.Subtract(New TimeSpan(0, 0, 1))
+            tsRemaining = tsRemaining.Subtract(New TimeSpan(0, 0, 1))
             UpdateTime()
         End If
 
@@ -521,7 +521,7 @@ Public Class frmMain
     Private Sub UpdateTime()
         ' The backslash makes the colon literal in the format string. Example: 90 seconds
         ' shows as 00:01:30.
-        Dim sTime As String = Format(tsElapsed.Hours, "00\:") + Format(tsElapsed.Minutes, "00\:") + Format(tsElapsed.Seconds, "00")
+        Dim sTime As String = Format(tsRemaining.Hours, "00\:") + Format(tsRemaining.Minutes, "00\:") + Format(tsRemaining.Seconds, "00")
 
         ' Time remaining
         ledMain.DrawWord(159, 70, sTime, 3)
@@ -601,7 +601,7 @@ Public Class frmMain
         ' Boolean.ToString gives True or False, so the value is 4 or 5 characters wide before
         ' it is upper-cased.
         ledMain.DrawWord(135 - (bPlaySounds.ToString.Length * 5), 35, bPlaySounds.ToString.ToUpper, 3)
-        ledMain.DrawWord(135 - (intRemainingSeconds.ToString.Length * 5), 45, intRemainingSeconds.ToString, 3)
+        ledMain.DrawWord(135 - (intSecondsPerWord.ToString.Length * 5), 45, intSecondsPerWord.ToString, 3)
 
         ledMain.DrawWord(10, 60, "PRESS + OR - TO SET THE WORD LENGTH", 3)
         ledMain.DrawWord(10, 70, "PRESS S TO TOGGLE SOUND ON OR OFF", 3)
@@ -984,7 +984,7 @@ Public Class frmMain
             oReader = New StreamReader(Application.StartupPath + "\Options.txt", System.Text.Encoding.UTF8)
             bPlaySounds = CBool(oReader.ReadLine)
             intMinWordLength = CInt(oReader.ReadLine)
-            intRemainingSeconds = CInt(oReader.ReadLine)
+            intSecondsPerWord = CInt(oReader.ReadLine)
         Catch err As Exception
             MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Options.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
@@ -1002,7 +1002,7 @@ Public Class frmMain
             ' False.
             oWriter.WriteLine(CInt(bPlaySounds))
             oWriter.WriteLine(intMinWordLength)
-            oWriter.WriteLine(intRemainingSeconds)
+            oWriter.WriteLine(intSecondsPerWord)
         Catch err As Exception
             MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Options.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
@@ -1340,12 +1340,12 @@ Public Class frmMain
                     DrawOptionsScreen()
                 ' Seconds move in steps of 5, and a result of 0 snaps back to 5.
                 Case Keys.PageDown
-                    intRemainingSeconds -= 5
-                    If intRemainingSeconds = 0 Then intRemainingSeconds = 5
+                    intSecondsPerWord -= 5
+                    If intSecondsPerWord = 0 Then intSecondsPerWord = 5
                     DrawOptionsScreen()
                 Case Keys.PageUp
-                    intRemainingSeconds += 5
-                    If intRemainingSeconds = 65535 Then intRemainingSeconds = 65535
+                    intSecondsPerWord += 5
+                    If intSecondsPerWord = 65535 Then intSecondsPerWord = 65535
                     DrawOptionsScreen()
                 Case Keys.S ' Toggle sound
                     bPlaySounds = Not bPlaySounds

@@ -139,7 +139,7 @@ Public Class GameTests
             For press As Integer = 1 To 12
                 g.Key(Keys.PageDown)
             Next
-            Assert.Equal(5, g.Field("intRemainingSeconds"))
+            Assert.Equal(5, g.Field("intSecondsPerWord"))
             Assert.True(g.Shows(125, 25, "20"))
             Assert.True(g.Shows(130, 45, "5"))
 
