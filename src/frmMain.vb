@@ -1328,13 +1328,13 @@ Public Class frmMain
         If bShowingOptions Then
             ' Showing options screen
             Select Case e.KeyCode
-                ' 189 and 187 are the main-keyboard minus and plus keys, alongside the
-                ' numeric-pad keys. The length stays between 4 and 20.
-                Case Keys.Subtract, 189 ' Key down
+                ' The numeric-pad and main-keyboard minus and plus keys both work. The length
+                ' stays between 4 and 20.
+                Case Keys.Subtract, Keys.OemMinus ' Key down
                     intMinWordLength -= 1
                     If intMinWordLength < 4 Then intMinWordLength = 4
                     DrawOptionsScreen()
-                Case Keys.Add, 187 ' Key up
+                Case Keys.Add, Keys.Oemplus ' Key up
                     intMinWordLength += 1
                     If intMinWordLength > 20 Then intMinWordLength = 20
                     DrawOptionsScreen()
