@@ -390,20 +390,20 @@ Public Class frmMain
     ''' right. Letters are 6 cells apart: P, the 10th in its row, lands at x = 20 + 9 * 6 = 74.
     ''' </summary>
     Private Sub UpdateRemainingLetters()
-        Dim intLoc1 As Integer = 20 'X
-        Dim intLoc2 As Integer = 105 'Y
+        Dim intX As Integer = 20
+        Dim intY As Integer = 105
         For Each chr As Char In sValidLetters.ToCharArray
-            If chr = "A"c Then intLoc1 = 22 : intLoc2 = 111
-            If chr = "Z"c Then intLoc1 = 25 : intLoc2 = 117
+            If chr = "A"c Then intX = 22 : intY = 111
+            If chr = "Z"c Then intX = 25 : intY = 117
             ' Intensity 2 marks letters already guessed and 3 marks letters still available.
             If sGuessedLetters.IndexOf(chr) > -1 Then
                 ' Letter has been guessed
-                ledMain.DrawLetter(intLoc1, intLoc2, chr, 2)
+                ledMain.DrawLetter(intX, intY, chr, 2)
             Else
                 ' Letter is available
-                ledMain.DrawLetter(intLoc1, intLoc2, chr, 3)
+                ledMain.DrawLetter(intX, intY, chr, 3)
             End If
-            intLoc1 += 6
+            intX += 6
         Next
     End Sub
 
