@@ -24,13 +24,13 @@ Partial Public Class LEDDisplay
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         With e.Graphics
             .FillRectangle(Brushes.Black, e.ClipRectangle)
-            For intRow As Integer = 0 To 199
-                For intColumn As Integer = 0 To 126
+            For intXX As Integer = 0 To 199
+                For intYY As Integer = 0 To 126
                     ' Dots sit on a 3-pixel pitch as 2x2 ellipses; a dot is repainted only when
                     ' its top-left pixel lies inside the clip rectangle.
-                    If e.ClipRectangle.Contains(intRow * 3, intColumn * 3) Then
-                        Using brDot As New SolidBrush(cDotColors(intDots(intRow, intColumn)))
-                            .FillEllipse(brDot, intRow * 3, intColumn * 3, 2, 2)
+                    If e.ClipRectangle.Contains(intXX * 3, intYY * 3) Then
+                        Using brDot As New SolidBrush(cDotColors(intDots(intXX, intYY)))
+                            .FillEllipse(brDot, intXX * 3, intYY * 3, 2, 2)
                         End Using
                     End If
                 Next
