@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-
 ''' <summary>
 ''' Opens the real frmMain, as Sub Main does, after laying Words.txt and Used.txt (none when words
 ''' is Nothing) and Options.txt (when given) where Application.StartupPath points, and reaches its

@@ -1,7 +1,3 @@
-Imports System.IO
-Imports System.Drawing
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' One test a job of the game, each driving frmMain through its own handlers.
 ''' </summary>
