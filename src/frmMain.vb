@@ -939,7 +939,7 @@ Public Class frmMain
             intGuesses = Integer.Parse(oReader.ReadLine)
             intRight = Integer.Parse(oReader.ReadLine)
         Catch err As Exception
-            MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Stats.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Stats.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             If Not oReader Is Nothing Then oReader.Close()
@@ -959,7 +959,7 @@ Public Class frmMain
             oWriter.WriteLine(intGuesses)
             oWriter.WriteLine(intRight)
         Catch err As Exception
-            MessageBox.Show("An error occured writing the file " + Application.StartupPath + "\Stats.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured writing the file " + Application.StartupPath + "\Stats.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             If Not oWriter Is Nothing Then oWriter.Close()
@@ -986,7 +986,7 @@ Public Class frmMain
             intMinWordLength = CInt(oReader.ReadLine)
             intSecondsPerWord = CInt(oReader.ReadLine)
         Catch err As Exception
-            MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Options.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Options.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             If Not oReader Is Nothing Then oReader.Close()
@@ -1004,7 +1004,7 @@ Public Class frmMain
             oWriter.WriteLine(intMinWordLength)
             oWriter.WriteLine(intSecondsPerWord)
         Catch err As Exception
-            MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Options.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Options.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             If Not oWriter Is Nothing Then oWriter.Close()
@@ -1079,7 +1079,7 @@ Public Class frmMain
             oReader = New StreamReader(sourceFile, System.Text.Encoding.UTF8)
             sText = oReader.ReadToEnd
         Catch err As Exception
-            MessageBox.Show("An error occured reading from the file " + sourceFile + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or select another file. Make sure the file is in plaintext format.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured reading from the file " + sourceFile + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or select another file. Make sure the file is in plaintext format.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             ' Free resources
@@ -1126,7 +1126,7 @@ Public Class frmMain
             End If
 
         Catch err As Exception
-            MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Words.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Words.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             ' Free resources
@@ -1159,7 +1159,7 @@ Public Class frmMain
         Try
             ' Open Words.txt and add the words to alWords
             oReader = New StreamReader(Application.StartupPath + "\Words.txt")
-            alWords.AddRange(oReader.ReadToEnd.Replace(Chr(13), "").Split(Chr(10)))
+            alWords.AddRange(oReader.ReadToEnd.Replace(ControlChars.Cr, "").Split(ControlChars.Lf))
 
             ' Make sure there are no empty strings
             While alWords.Contains("")
@@ -1167,7 +1167,7 @@ Public Class frmMain
                 alWords.Remove("")
             End While
         Catch err As Exception
-            MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Words.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Words.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             ' Free resources
@@ -1177,14 +1177,14 @@ Public Class frmMain
         Try
             ' Open Used.txt and add the words to alUsed
             oReader = New StreamReader(Application.StartupPath + "\Used.txt")
-            alUsed.AddRange(oReader.ReadToEnd.Replace(Chr(13), "").Split(Chr(10)))
+            alUsed.AddRange(oReader.ReadToEnd.Replace(ControlChars.Cr, "").Split(ControlChars.Lf))
 
             ' Make sure there are no empty strings
             While alUsed.Contains("")
                 alUsed.Remove("")
             End While
         Catch err As Exception
-            MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Used.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured reading the file " + Application.StartupPath + "\Used.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             ' Free resources
@@ -1209,7 +1209,7 @@ Public Class frmMain
             Next
 
         Catch err As Exception
-            MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Words.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Words.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             ' Free resources
@@ -1226,7 +1226,7 @@ Public Class frmMain
             Next
 
         Catch err As Exception
-            MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Used.txt" + Chr(13) + Chr(10) + err.Message + Chr(13) + Chr(10) + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("An error occured writing to the file " + Application.StartupPath + "\Used.txt" + ControlChars.CrLf + err.Message + ControlChars.CrLf + "Please try again or check the access rights to the file.", "Hangman", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             ' Free resources
